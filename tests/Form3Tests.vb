@@ -18,7 +18,8 @@ Public Class Form3Tests
     End Function
 
     ''' <summary>
-    ''' Clicks OK and returns the text of each 入力方法 message box, closing it as it comes up.
+    ''' Clicks OK and returns the text of each 入力方法 message box, closing it as it comes up
+    ''' (under Mono the box is a form in Application.OpenForms that keeps its text in msgbox_text).
     ''' </summary>
     Private Function ClickOk(form As Form3) As List(Of String)
         Dim shown As New List(Of String)
