@@ -5,8 +5,10 @@
 Public Class Form3Tests
     Implements IDisposable
 
+    Private ReadOnly ini As String = Path.GetTempFileName()
+
     Private Function Open(ParamArray lines() As String) As Form3
-        sFilePathD = Path.GetTempFileName()
+        sFilePathD = ini
         File.WriteAllLines(sFilePathD, lines)
         Dim form As New Form3()
         form.Show()
@@ -103,6 +105,6 @@ Public Class Form3Tests
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        File.Delete(sFilePathD)
+        File.Delete(ini)
     End Sub
 End Class
