@@ -1,5 +1,4 @@
 Imports System.IO
-Imports System.Drawing.Printing
 Imports System.Text
 
 Public Class Form3
