@@ -124,7 +124,7 @@ Public Class Form3
         ' Four means all three range checks and the order check passed; otherwise nothing is
         ' written and the form stays open.
         If iErrflg = 4 Then
-            File.WriteAllLines(sFilePathD, sArrayD, System.Text.Encoding.Default)
+            File.WriteAllLines(sFilePathD, sArrayD, Encoding.Default)
             Me.Close()
         End If
 

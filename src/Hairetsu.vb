@@ -12,6 +12,6 @@ Public Module Hairetsu
     ''' <summary>
     ''' Fixed from the working directory at first use of the module, not the executable's folder.
     ''' </summary>
-    Public sFilePathD As String = System.IO.Directory.GetCurrentDirectory() & "\DATA4.ini"
+    Public sFilePathD As String = Directory.GetCurrentDirectory() & "\DATA4.ini"
     Public AreaFlg As Integer
 End Module
